@@ -319,6 +319,7 @@ Public Class Episode
             If Not Directory.Exists(Value.Replace(ImageName, "")) Then Directory.CreateDirectory(Value.Replace(ImageName, ""))
             Img.Save(Value)
             Img.Dispose()
+            Response.Close()
         End If
     End Sub
 End Class

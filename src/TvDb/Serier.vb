@@ -342,6 +342,7 @@ Namespace TvDb
                 End If
                 x.Save(Value)
                 x.Dispose()
+                r.Close()
             End If
         End Sub
 
