@@ -375,6 +375,9 @@ Public Class Form1
             ' for a series that is gone.
             serie.Detelte(SelectedSerie.id)
 
+            Dim TvDbSerie As New TvDb.Serier
+            TvDbSerie.Detelte(SelectedSerie.id)
+
             Dim Torrents As New Torrents
 
             Torrents.Detelte(SelectedSerie.id)
@@ -511,10 +514,10 @@ Public Class Form1
                 If Not lastTorrent Is Nothing Then
                     ' The next episode is the first torrent after the last one that still has no
                     ' Antal. Its air date is looked up in TvDb.
-                    KommandeEpisod = New TorrentWatcher.TvDb.Episode().GetById((From x As Torrents In New Torrents().GetBySerieId(Serie.id) Where x.Antal = Nothing And x.Sesong >= lastTorrent.Sesong And x.Episod > lastTorrent.Episod).FirstOrDefault().EpisodId)
+                    KommandeEpisod = New TorrentWatcher.TvDb.Episode().GetById((From x As Torrents In New Torrents().GetBySerieId(Serie.id) Where x.Antal = Nothing And x.Sesong >= lastTorrent.Sesong And x.Episod > lastTorrent.Episod Select x.EpisodId).FirstOrDefault())
 
                 Else
-                    KommandeEpisod = New TvDb.Episode().GetById((From x As Torrents In New Torrents().GetBySerieId(Serie.id) Where x.Antal = Nothing).FirstOrDefault().EpisodId)
+                    KommandeEpisod = New TvDb.Episode().GetById((From x As Torrents In New Torrents().GetBySerieId(Serie.id) Where x.Antal = Nothing Select x.EpisodId).FirstOrDefault())
 
                 End If
                 If Not KommandeEpisod Is Nothing Then

@@ -39,10 +39,11 @@ Public Class MySeriesFiles
         End If
         Dim searchFormat As New Regex("^.*\\" & SerieTitel & ".*" & Sesong & ".{1,2}" & episod & ".*[^sample]\..{3,4}$")
         Dim di As New IO.DirectoryInfo(S.MyFolder)
-        ' The title must start right after a backslash, so it can come from a folder name. Season
+        ' The title must start right after a path separator (\ on Windows, / under Mono on Linux),
+        ' so it can come from a folder name. Season
         ' and episode are inserted unpadded: "Lost", 2, 5 matches "\Lost.S02E05.x264.mkv". The
         ' character just before the extension dot must not be s, a, m, p, l or e.
-        Dim Fil As FileInfo = (From FI In di.GetFiles("*", SearchOption.AllDirectories) Where Regex.IsMatch(FI.FullName, "^.*\\" & SerieTitel & ".*" & Sesong & ".{1,2}" & episod & ".*[^sample]\..{3,4}$", RegexOptions.IgnoreCase) Select FI).SingleOrDefault
+        Dim Fil As FileInfo = (From FI In di.GetFiles("*", SearchOption.AllDirectories) Where Regex.IsMatch(FI.FullName, "^.*[\\/]" & SerieTitel & ".*" & Sesong & ".{1,2}" & episod & ".*[^sample]\..{3,4}$", RegexOptions.IgnoreCase) Select FI).SingleOrDefault
         If Not Fil Is Nothing Then
             Dim MyFil As New MySeriesFiles
             MyFil.File = Fil.FullName

@@ -25,7 +25,7 @@ Public Class Settings
         End Get
         Set(ByVal value As String)
             Dim xmlDoc As XDocument = XDocument.Load(XmlDb)
-            xmlDoc.Elements("Serier").Elements("Settings").Elements("MyFolder").Value = value
+            xmlDoc.Elements("Serier").Elements("Settings")(0).SetElementValue("MyFolder", value)
             ' A failed save is ignored, and the in-memory value still changes.
             Try
                 xmlDoc.Save(XmlDb)

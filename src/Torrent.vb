@@ -18,7 +18,7 @@ Public Class Torrent
         Dim Instellningar As New Settings
         Dim XmlData As XDocument = XDocument.Load(Instellningar.XmlDb)
 
-        Dim Q = From T In XmlData.<Serier>.<Torrentz>.<item> Where T.<EpisodId>.Value = EpisodId Select T
+        Dim Q = From T In XmlData.<Serier>.<Torrentz>.<item> Where T.<EpisodId>.Value = EpisodId From X In T.<Torrent> Select X
 
         Dim Torrents As New List(Of Torrent)
 
@@ -27,14 +27,13 @@ Public Class Torrent
 
                 Dim T As New Torrent
 
-                ' Value on these sequences reads only the first Torrent child of each item.
-                T.Titel = XMLTorrent.<Torrent>.<Titel>.Value
-                T.TorrentFil = XMLTorrent.<Torrent>.<TorrentFil>.Value
-                T.Url = XMLTorrent.<Torrent>.<Url>.Value
+                T.Titel = XMLTorrent.<Titel>.Value
+                T.TorrentFil = XMLTorrent.<TorrentFil>.Value
+                T.Url = XMLTorrent.<Url>.Value
 
                 ' A missing or unparsable pubDate leaves the default Date value.
-                If IsDate(XMLTorrent.<Torrent>.<pubDate>.Value) Then
-                    T.pubDate = XMLTorrent.<Torrent>.<pubDate>.Value
+                If IsDate(XMLTorrent.<pubDate>.Value) Then
+                    T.pubDate = XMLTorrent.<pubDate>.Value
                 End If
 
                 Torrents.Add(T)

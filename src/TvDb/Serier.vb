@@ -288,6 +288,13 @@ Namespace TvDb
                                     New XElement("zap2it_id", zap2it_id)))
             doc2.Save(Setting1.XmlDb)
         End Sub
+        Public Sub Detelte(ByVal SerieId As Integer)
+            Dim Setting As New Settings
+            Dim doc As XDocument = XDocument.Load(Setting.XmlDb)
+            doc.Elements("Serier").Elements("TvDb").Elements("Serier").Elements("item").Where(Function(xe) xe.Elements("id").Value = SerieId).Remove()
+            doc.Elements("Serier").Elements("TvDb").Elements("Episodes").Elements("item").Where(Function(xe) xe.Elements("seriesid").Value = SerieId).Remove()
+            doc.Save(Setting.XmlDb)
+        End Sub
         Public Property id As Integer
         Public Property Actors As String
         Public Property Airs_DayOfWeek As String

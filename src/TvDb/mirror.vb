@@ -25,17 +25,17 @@ Namespace TvDb
         Public Property Typemask() As Integer
         ReadOnly Property HasZip As Boolean
             Get
-
+                Return (Typemask And 4) <> 0
             End Get
         End Property
         ReadOnly Property HasBanner As Boolean
             Get
-
+                Return (Typemask And 2) <> 0
             End Get
         End Property
         ReadOnly Property HasXml As Boolean
             Get
-
+                Return (Typemask And 1) <> 0
             End Get
         End Property
     End Class
