@@ -6,7 +6,8 @@ set -eu
 cd "$(dirname "$0")"
 top=$PWD
 port=${STUB_PORT:-8642}
-if ! command -v mono >/dev/null || ! command -v xvfb-run >/dev/null || [ ! -d /usr/lib/mono/4.5/Facades ]; then
+if ! { command -v mono && command -v xvfb-run && command -v xauth && command -v openbox; } >/dev/null ||
+    [ ! -d /usr/lib/mono/4.5/Facades ]; then
     apt-get update
     DEBIAN_FRONTEND=noninteractive apt-get install -y --no-install-recommends \
         mono-devel libmono-system-windows-forms4.0-cil xvfb xauth openbox
@@ -19,7 +20,7 @@ install -m 755 stubs/vlc.exe "/Program Files/VideoLAN/VLC/vlc.exe"
 mono stubs/bin/Debug/net48/StubServer.exe "$port" > /tmp/stubserver.log 2>&1 &
 server=$!
 trap 'kill $server 2>/dev/null' EXIT
-until (exec 3<>"/dev/tcp/127.0.0.1/$port") 2>/dev/null; do sleep 0.2; done
+for _ in $(seq 150); do (exec 3<>"/dev/tcp/127.0.0.1/$port") 2>/dev/null && break; sleep 0.2; done
 export http_proxy=http://127.0.0.1:$port
 # Without a display: Xvfb, with openbox to minimize and restore the window.
 gui() {
