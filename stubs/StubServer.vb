@@ -36,9 +36,10 @@ Module StubServer
         Dim Lang As String = Path.GetFileNameWithoutExtension(Last)
         Dim Reply As XElement = Nothing
         If Request.Url.Host = "thetvdb.com" AndAlso Parts(0) = "banners" Then
-            ' A blank picture for any banner, fanart or episode image.
+            ' A plain grey picture for any banner, fanart or episode image.
             Response.ContentType = "image/png"
-            Using Picture As New Bitmap(2, 2)
+            Using Picture As New Bitmap(2, 2), Painter As Graphics = Graphics.FromImage(Picture)
+                Painter.Clear(Color.SlateGray)
                 Picture.Save(Response.OutputStream, ImageFormat.Png)
             End Using
             Return
