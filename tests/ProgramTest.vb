@@ -95,5 +95,6 @@ Public MustInherit Class ProgramTest
         Console.WriteLine("HOOK thread " & Threading.Thread.CurrentThread.ManagedThreadId & " has " & (Global.TorrentWatcher.My.MyProject.Forms.m_Form1 IsNot Nothing))
         Global.TorrentWatcher.My.MyProject.Forms.Form1 = Nothing
         Environment.CurrentDirectory = Previous
+        Directory.Delete(Folder, True)
     End Sub
 End Class
