@@ -51,12 +51,8 @@ Public Class DataTests
 
     <Fact>
     Public Sub GetAllFilesListsMyFolderWithSubfolders()
-        Directory.CreateDirectory("media/Lost")
-        File.WriteAllText("media/a.avi", "")
-        File.WriteAllText("media/Lost/b.mkv", "")
-        Dim S As New Settings
-        S.MyFolder = Path.Combine(Folder, "media")
-        Assert.Equal({"a.avi", "b.mkv"}, New MySeriesFiles().GetAllFiles().Select(Function(M) M.Filename).OrderBy(Function(N) N))
+        MyFolder("media", "Lost.S04E13.HDTV.avi")
+        Assert.Equal({"Lost.S04E13.HDTV.avi", "Other.S01E01.avi"}, New MySeriesFiles().GetAllFiles().Select(Function(M) M.Filename).OrderBy(Function(N) N))
     End Sub
 
     <Fact>

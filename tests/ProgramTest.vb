@@ -91,6 +91,17 @@ Public MustInherit Class ProgramTest
         Next
     End Sub
 
+    ' A folder with a Lost S04E13 file among others, as "Min Mapp".
+    Protected Function MyFolder(ByVal Name As String, ByVal Episode As String) As String
+        Dim Media As String = Path.Combine(Folder, Name)
+        Directory.CreateDirectory(Path.Combine(Media, "Lost"))
+        File.WriteAllText(Path.Combine(Media, "Lost", Episode), "")
+        File.WriteAllText(Path.Combine(Media, "Other.S01E01.avi"), "")
+        Dim S As New Settings
+        S.MyFolder = Media
+        Return Media
+    End Function
+
     Public Sub Dispose() Implements IDisposable.Dispose
         Console.WriteLine("HOOK thread " & Threading.Thread.CurrentThread.ManagedThreadId & " has " & (Global.TorrentWatcher.My.MyProject.Forms.m_Form1 IsNot Nothing))
         Global.TorrentWatcher.My.MyProject.Forms.Form1 = Nothing

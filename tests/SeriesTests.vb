@@ -122,11 +122,7 @@ Public Class SeriesTests
 
     <Fact>
     Public Sub PlayStartsVlcWithTheEpisodesFile()
-        Dim Media As String = Path.Combine(Folder, "media")
-        Directory.CreateDirectory(Media)
-        File.WriteAllText(Path.Combine(Media, "Lost.S04E13.720p.x264.mkv"), "")
-        Dim S As New Settings
-        S.MyFolder = Media
+        Dim Media As String = MyFolder("media", "Lost.S04E13.720p.x264.mkv")
         Dim F As Form1 = Open()
         AddSerie(F, "Lost")
         Search(F)
@@ -134,6 +130,6 @@ Public Class SeriesTests
         Node(F, "S04", "E13 V")
         Click(F.BtnWatch)
         Pump(Function() File.Exists("vlc.log"))
-        Assert.Equal(Path.Combine(Media, "Lost.S04E13.720p.x264.mkv"), File.ReadAllText("vlc.log").Trim())
+        Assert.Equal(Path.Combine(Media, "Lost", "Lost.S04E13.720p.x264.mkv"), File.ReadAllText("vlc.log").Trim())
     End Sub
 End Class

@@ -94,17 +94,6 @@ Public Class WindowTests
         Assert.Equal({"The Watchers", "S1", "E2"}, Row(F, "The Watchers"))
     End Sub
 
-    ' A folder with a Lost S04E13 file among others, as "Min Mapp".
-    Private Function MyFolder(ByVal Name As String, ByVal Episode As String) As String
-        Dim Media As String = Path.Combine(Folder, Name)
-        Directory.CreateDirectory(Path.Combine(Media, "Lost"))
-        File.WriteAllText(Path.Combine(Media, "Lost", Episode), "")
-        File.WriteAllText(Path.Combine(Media, "Other.S01E01.avi"), "")
-        Dim S As New Settings
-        S.MyFolder = Media
-        Return Media
-    End Function
-
     <Fact>
     Public Sub MyFolderIsKeptAndSokFindsLostS04E13()
         Dim Media As String = MyFolder("media", "Lost.S04E13.720p.HDTV.x264.mkv")
