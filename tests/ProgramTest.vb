@@ -103,7 +103,6 @@ Public MustInherit Class ProgramTest
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Console.WriteLine("HOOK thread " & Threading.Thread.CurrentThread.ManagedThreadId & " has " & (Global.TorrentWatcher.My.MyProject.Forms.m_Form1 IsNot Nothing))
         Global.TorrentWatcher.My.MyProject.Forms.Form1 = Nothing
         Environment.CurrentDirectory = Previous
         Directory.Delete(Folder, True)
