@@ -6,14 +6,16 @@ set -eu
 cd "$(dirname "$0")"
 top=$PWD
 port=${STUB_PORT:-8642}
-if ! { command -v mono && command -v xvfb-run && command -v xauth && command -v openbox; } >/dev/null ||
+if ! { command -v mono && command -v xvfb-run && command -v xauth && command -v openbox && command -v trayer; } >/dev/null ||
     [ ! -d /usr/lib/mono/4.5/Facades ]; then
     apt-get update
     DEBIAN_FRONTEND=noninteractive apt-get install -y --no-install-recommends \
-        mono-devel libmono-system-windows-forms4.0-cil xvfb xauth openbox
+        mono-devel libmono-system-windows-forms4.0-cil xvfb xauth openbox trayer
 fi
 dotnet build -v q -nologo src/TorrentWatcher.vbproj
 dotnet build -v q -nologo stubs/StubServer.vbproj
+# NuGet's restore must not go through the stand-in server, so the tests are built before it starts.
+if [ "${1:-}" = test ]; then dotnet build -v q -nologo tests/TorrentWatcher.Tests.vbproj; fi
 # The VLC stand-in, where Mono looks for C:\Program Files\VideoLAN\VLC\vlc.exe.
 mkdir -p "/Program Files/VideoLAN/VLC"
 install -m 755 stubs/vlc.exe "/Program Files/VideoLAN/VLC/vlc.exe"
@@ -22,14 +24,13 @@ server=$!
 trap 'kill $server 2>/dev/null' EXIT
 for _ in $(seq 150); do (exec 3<>"/dev/tcp/127.0.0.1/$port") 2>/dev/null && break; sleep 0.2; done
 export http_proxy=http://127.0.0.1:$port
-# Without a display: Xvfb, with openbox to minimize and restore the window.
+# Without a display: Xvfb, with openbox to minimize and restore the window and trayer's tray.
 gui() {
     if [ -n "${DISPLAY:-}" ]; then "$@"
-    else xvfb-run -a -s "-screen 0 1024x768x24" sh -c 'openbox & sleep 1; exec "$@"' gui "$@"; fi
+    else xvfb-run -a -s "-screen 0 1024x768x24" sh -c 'openbox & trayer --edge top --align right --width 50 --height 24 --SetDockType true --SetPartialStrut false & sleep 1; exec "$@"' gui "$@"; fi
 }
 case "${1:-}" in
 test)
-    dotnet build -v q -nologo tests/TorrentWatcher.Tests.vbproj
     # The verdict comes from the results file: as the runner's process ends, Mono may still fail
     # in the finalizer of a tray icon that a worker thread's hidden Form1 left behind.
     rm -f /tmp/torrentwatcher-tests.xml
