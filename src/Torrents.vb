@@ -315,13 +315,6 @@ Public Class Torrents
                     SerieEpisoder = From TQ In xmlTorrentz.Elements("rss").Elements("channel").Elements("item") _
                      Select TQ
                     If SerieEpisoder.Count <> 0 Then
-                        For Each SerieEpisod As XElement In SerieEpisoder
-                            Dim oTorrent As New Torrent
-                            oTorrent.Url = SerieEpisod.<guid>.Value
-                            oTorrent.pubDate = SerieEpisod.<pubDate>.Value
-                            oTorrent.Titel = SerieEpisod.<title>.Value
-                            oTorrent.CreateNew(T.EpisodId)
-                        Next
                         ' A Url with the /tv prefix makes VerifiedSource true; the search Url from
                         ' the general feed makes it false.
                         T.Url = "http://www.torrentz.com/tv?q=" & SerieSuche
@@ -335,6 +328,13 @@ Public Class Torrents
                         End If
                     End If
                     If SerieEpisoder.Count <> 0 Then
+                        For Each SerieEpisod As XElement In SerieEpisoder
+                            Dim oTorrent As New Torrent
+                            oTorrent.Url = SerieEpisod.<guid>.Value
+                            oTorrent.pubDate = SerieEpisod.<pubDate>.Value
+                            oTorrent.Titel = SerieEpisod.<title>.Value
+                            oTorrent.CreateNew(T.EpisodId)
+                        Next
                         T.Antal = SerieEpisoder.Count
                         T.Uppdaterad = Date.Now
                         T.Update()

@@ -2,6 +2,8 @@
 ' picture server (thetvdb.com/banners) and the torrent site's RSS feeds (www.torrentz.com).
 ' The program reaches it through http_proxy=http://127.0.0.1:PORT, so no host name in src/
 ' changes. It answers from catalogue.xml beside it, or the file named by its second argument.
+' feed_tv holds the catalogue's torrents with feed="tv", feed_movies those with feed="movies",
+' and the general feed every torrent, whatever its feed attribute.
 ' Usage: mono StubServer.exe PORT [catalogue.xml]
 Imports System.Drawing
 Imports System.Drawing.Imaging
@@ -45,7 +47,8 @@ Module StubServer
             Return
         ElseIf Request.Url.Host = "www.torrentz.com" AndAlso Parts.Length = 1 Then
             Select Case Last
-                Case "feed_tv", "feed" : Reply = Feed("tv", Request.QueryString("q"))
+                Case "feed_tv" : Reply = Feed("tv", Request.QueryString("q"))
+                Case "feed" : Reply = Feed(Nothing, Request.QueryString("q"))
                 Case "feed_movies" : Reply = Feed("movies", Request.QueryString("q"))
             End Select
         ElseIf Request.Url.Host = "www.thetvdb.com" AndAlso Parts(0) = "api" Then
@@ -75,11 +78,12 @@ Module StubServer
         End If
     End Sub
 
-    ' Every TV or movie torrent of the catalogue whose title holds each word of the query.
+    ' Every torrent of the catalogue of the feed's kind (the general feed: of every kind) whose
+    ' title holds each word of the query.
     Function Feed(ByVal Kind As String, ByVal Query As String) As XElement
         Dim Words() As String = If(Query, "").ToLower.Split(New Char() {" "c}, StringSplitOptions.RemoveEmptyEntries)
         Return <rss version="2.0"><channel><title>torrentz</title>
-                   <%= From T In Catalogue.<Torrent> Where T.@feed = Kind AndAlso Words.All(Function(W) T.@title.ToLower.Contains(W))
+                   <%= From T In Catalogue.<Torrent> Where (Kind Is Nothing OrElse T.@feed = Kind) AndAlso Words.All(Function(W) T.@title.ToLower.Contains(W))
                        Select <item><title><%= T.@title %></title><guid>http://www.torrentz.com/<%= T.@hash %></guid><pubDate><%= T.@pubDate %></pubDate></item> %>
                </channel></rss>
     End Function

@@ -91,6 +91,18 @@ Public Class SeriesTests
     End Sub
 
     <Fact>
+    Public Sub AnEpisodeFoundOnlyOnTheGeneralFeedIsNotVerified()
+        Dim F As Form1 = Open()
+        AddSerie(F, "Lost Worlds")
+        Search(F)
+        Assert.Equal("1", Item(1, 1).<Antal>.Value)
+        Assert.Equal("http://www.torrentz.com/search?q=Lost Worlds S01 E01", Item(1, 1).<Url>.Value)
+        Assert.Single(Item(1, 1).<Torrent>)
+        F.LVSerier.Items(0).Selected = True
+        Assert.Equal({"E01"}, Node(F, "S01").Nodes.Cast(Of TreeNode).Select(Function(N) N.Text))
+    End Sub
+
+    <Fact>
     Public Sub TheBackgroundSearchMovesAFoundMovie()
         Dim F As Form1 = Open()
         For Each Titel In {"Inception", "Nowhere"}
