@@ -203,7 +203,9 @@ Public Class Form1
     End Sub
 
     Private Sub BTNAdd_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BTNAdd.Click
-        If Not TbNewSerie.Text = "" Then
+        ' As in TimerUppdate_Tick, a busy worker is not started again, and the new series is not
+        ' added while the periodic update writes the database.
+        If Not TbNewSerie.Text = "" And Not BWNewSerie.IsBusy And Not BackgroundWorker1.IsBusy Then
             BWNewSerie.RunWorkerAsync(TbNewSerie.Text)
 
         End If
@@ -712,7 +714,7 @@ Public Class Form1
 
             Dim x As Serier = New Serier
 
-            x.Titel = TbNewSerie.Text
+            x.Titel = e.Argument
             x.SerieId = SerieId
             x.CreateNew()
 

@@ -10,6 +10,8 @@ Public Class DataTests
         Assert.Equal(2004, New Torrents().GetEpisod(80001, 1, 3).EpisodId)
         Assert.Equal(0, Episode.GetNewEpisode(80001, 1, 3).id)
         Assert.Null(Episode.GetNewEpisode(99999, 1, 1))
+        ' An episode without a first-aired date.
+        Assert.Equal(4001, Episode.GetNewEpisode(80003, 1, 1).id)
     End Sub
 
     <Fact>

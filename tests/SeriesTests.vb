@@ -26,7 +26,13 @@ Public Class SeriesTests
         Assert.False(F.BWNewSerie.IsBusy)
         AddSerie(F, "Nowhere Man")
         Assert.Empty(F.LVSerier.Items)
-        AddSerie(F, "The Watchers")
+        ' Enter pressed twice, then the next title typed while the first is fetched.
+        F.TbNewSerie.Text = "The Watchers"
+        Click(F.BTNAdd)
+        Click(F.BTNAdd)
+        F.TbNewSerie.Text = "Lost"
+        Pump(Function() Not F.BWNewSerie.IsBusy AndAlso F.TbNewSerie.Text = "" AndAlso F.TabControl1.Enabled)
+        Assert.Equal("The Watchers", New Serier().GetById("80001").Titel)
         Assert.Contains("Hämtar info om: The Watchers", F.TBLogg.Text)
         Assert.Equal(100, F.ProgressBar1.Value)
         Assert.Equal("The Watchers", F.LVSerier.Items(0).Text)
@@ -38,6 +44,9 @@ Public Class SeriesTests
         AddSerie(F, "The Watchers")
         Assert.Equal(4, XDocument.Load("tvdb.xml").Root.<TvDb>.<Episodes>.<item>.Count)
         Assert.Equal(4, Torrentz.Count)
+        ' A title with a query character, and no first-aired date or runtime.
+        AddSerie(F, "Cats + Dogs")
+        Assert.Equal({"Cats + Dogs", "S0", "E0", "Slut"}, Row(F, "Cats + Dogs"))
     End Sub
 
     <Fact>

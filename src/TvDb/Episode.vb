@@ -152,7 +152,7 @@ Public Class Episode
                     End If
                     Episode.EpisodeName = xEp.Elements("EpisodeName").Value
                     Episode.EpisodeNumber = xEp.Elements("EpisodeNumber").Value
-                    Episode.FirstAired = xEp.Elements("FirstAired").Value
+                    If IsDate(xEp.Elements("FirstAired").Value) Then Episode.FirstAired = xEp.Elements("FirstAired").Value
                     Episode.GuestStars = xEp.Elements("GuestStars").Value
                     Episode.IMDB_ID = xEp.Elements("IMDB_ID").Value
                     Episode.Language = xEp.Elements("Language").Value

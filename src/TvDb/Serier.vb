@@ -126,7 +126,7 @@ Namespace TvDb
         Public Function GetNewSerie(ByVal SerieTitel As String) As Serier
             Dim Setting As New Settings
             Dim TvdbMirror As New Mirror
-            Dim url As String = TvdbMirror.GetMirrors.MirrorPath & "/api/GetSeries.php?seriesname=" & SerieTitel & "&language=" & Setting.Language
+            Dim url As String = TvdbMirror.GetMirrors.MirrorPath & "/api/GetSeries.php?seriesname=" & Uri.EscapeDataString(SerieTitel) & "&language=" & Setting.Language
             Dim doc As XDocument = XDocument.Load(url)
             Dim BestLanguage = From xe In doc.Elements("Data").Elements("Series") Where xe.Elements("SeriesName").Value.ToLower = SerieTitel.ToLower Select xe
 
@@ -159,7 +159,7 @@ Namespace TvDb
                     newserier.SeriesName = LanguageSeries.Elements("SeriesName").Value
                     newserier.banner = LanguageSeries.Elements("banner").Value
                     newserier.Overview = LanguageSeries.Elements("Overview").Value
-                    newserier.FirstAired = LanguageSeries.Elements("FirstAired").Value
+                    If IsDate(LanguageSeries.Elements("FirstAired").Value) Then newserier.FirstAired = LanguageSeries.Elements("FirstAired").Value
                     newserier.IMDB_ID = LanguageSeries.Elements("IMDB_ID").Value
                     newserier.zap2it_id = LanguageSeries.Elements("zap2it_id").Value
                     newserier.id = LanguageSeries.Elements("id").Value
@@ -180,7 +180,7 @@ Namespace TvDb
                         newserier.banner = BackEng.Elements("banner").Value
                         newserier.ContentRating = BackEng.Elements("ContentRating").Value
                         newserier.fanart = BackEng.Elements("fanart").Value
-                        newserier.FirstAired = BackEng.Elements("FirstAired").Value
+                        If IsDate(BackEng.Elements("FirstAired").Value) Then newserier.FirstAired = BackEng.Elements("FirstAired").Value
                         newserier.Genre = BackEng.Elements("Genre").Value
                         newserier.id = BackEng.Elements("id").Value
                         newserier.IMDB_ID = BackEng.Elements("IMDB_ID").Value
@@ -189,7 +189,7 @@ Namespace TvDb
                         newserier.Network = BackEng.Elements("Network").Value
                         newserier.Overview = BackEng.Elements("Overview").Value
                         newserier.Rating = BackEng.Elements("Rating").Value
-                        newserier.Runtime = BackEng.Elements("Runtime").Value
+                        If IsNumeric(BackEng.Elements("Runtime").Value) Then newserier.Runtime = BackEng.Elements("Runtime").Value
                         newserier.SeriesID = BackEng.Elements("SeriesID").Value
                         newserier.SeriesName = BackEng.Elements("SeriesName").Value
                         newserier.Status = BackEng.Elements("Status").Value
