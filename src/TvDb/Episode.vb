@@ -309,17 +309,17 @@ Public Class Episode
             ' relative save path.
             Dim Url As String = "http://thetvdb.com/banners/" & Value
             Dim Request As WebRequest = WebRequest.Create(Url)
-            Dim Response As WebResponse = Request.GetResponse()
-            Dim _Reader As New StreamReader(Response.GetResponseStream, Encoding.UTF7)
-            Dim Img As Image = Image.FromStream(_Reader.BaseStream)
-            Dim ImageName As String = Path.GetFileName(Value)
+            Using Response As WebResponse = Request.GetResponse()
+                Dim _Reader As New StreamReader(Response.GetResponseStream, Encoding.UTF7)
+                Dim Img As Image = Image.FromStream(_Reader.BaseStream)
+                Dim ImageName As String = Path.GetFileName(Value)
 
-            ' Creates the local folder part of the name before saving, since Image.Save needs the
-            ' folder to exist.
-            If Not Directory.Exists(Value.Replace(ImageName, "")) Then Directory.CreateDirectory(Value.Replace(ImageName, ""))
-            Img.Save(Value)
-            Img.Dispose()
-            Response.Close()
+                ' Creates the local folder part of the name, if it has one, before saving, since
+                ' Image.Save needs the folder to exist.
+                If Value <> ImageName AndAlso Not Directory.Exists(Value.Replace(ImageName, "")) Then Directory.CreateDirectory(Value.Replace(ImageName, ""))
+                Img.Save(Value)
+                Img.Dispose()
+            End Using
         End If
     End Sub
 End Class

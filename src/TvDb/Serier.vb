@@ -339,17 +339,17 @@ Namespace TvDb
             If File.Exists(Value) = False Then
                 Dim imageUrl As String = "http://thetvdb.com/banners/" & Value
                 Dim request As WebRequest = WebRequest.Create(imageUrl)
-                Dim r As WebResponse = request.GetResponse()
-                Dim sr As New StreamReader(r.GetResponseStream(), System.Text.Encoding.UTF7)
-                Dim x As Image = Image.FromStream(sr.BaseStream())
+                Using r As WebResponse = request.GetResponse()
+                    Dim sr As New StreamReader(r.GetResponseStream(), System.Text.Encoding.UTF7)
+                    Dim x As Image = Image.FromStream(sr.BaseStream())
 
-                Dim filename As String = Path.GetFileName(Value)
-                If Directory.Exists(Value.Replace(filename, "")) = False Then
-                    Directory.CreateDirectory(Value.Replace(filename, ""))
-                End If
-                x.Save(Value)
-                x.Dispose()
-                r.Close()
+                    Dim filename As String = Path.GetFileName(Value)
+                    If Value <> filename AndAlso Directory.Exists(Value.Replace(filename, "")) = False Then
+                        Directory.CreateDirectory(Value.Replace(filename, ""))
+                    End If
+                    x.Save(Value)
+                    x.Dispose()
+                End Using
             End If
         End Sub
 
