@@ -203,7 +203,7 @@ Public Class Movie
         If M.Titel <> "" Then
             Dim F As New Functions
             If DateDiff(DateInterval.Hour, M.Uppdaterad, Date.Now) > 6 Then
-                Dim ms As String = M.Titel
+                Dim ms As String = Uri.EscapeDataString(M.Titel)
                 Dim xml As XDocument = XDocument.Load("http://www.torrentz.com/feed_movies?q=" & ms)
 
                 Dim filmer = From item In xml.Elements("rss").Elements("channel").Elements("item")
@@ -212,6 +212,7 @@ Public Class Movie
                 If filmer.Count <> 0 Then
                     M.Url = "http://www.torrentz.com/movies?q=" & ms
                     M.Antal = filmer.Count()
+                    Antal = M.Antal
                     M.Uppdaterad = Date.Now
                     M.Update(M.Titel)
                     Form1.NotifyIcon1.BalloonTipTitle = "Hittade en ny film"

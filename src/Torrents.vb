@@ -311,7 +311,7 @@ Public Class Torrents
                     If Len(EpisoderEpisod) = 1 Then EpisoderEpisod = "0" & EpisoderEpisod
 
                     Dim SerieSuche As String = SerieTitel & " S" & EpisoderSesong & " E" & EpisoderEpisod
-                    Dim xmlTorrentz As XDocument = XDocument.Load("http://www.torrentz.com/feed_tv?q=" & SerieSuche)
+                    Dim xmlTorrentz As XDocument = XDocument.Load("http://www.torrentz.com/feed_tv?q=" & Uri.EscapeDataString(SerieSuche))
                     SerieEpisoder = From TQ In xmlTorrentz.Elements("rss").Elements("channel").Elements("item") _
                      Select TQ
                     If SerieEpisoder.Count <> 0 Then
@@ -320,7 +320,7 @@ Public Class Torrents
                         T.Url = "http://www.torrentz.com/tv?q=" & SerieSuche
                     Else
                         ' Run a new query only in case of problems with the standart query
-                        xmlTorrentz = XDocument.Load("http://www.torrentz.com/feed?q=" & SerieSuche)
+                        xmlTorrentz = XDocument.Load("http://www.torrentz.com/feed?q=" & Uri.EscapeDataString(SerieSuche))
                         SerieEpisoder = From TQ In xmlTorrentz.Elements("rss").Elements("channel").Elements("item") _
                          Select TQ
                         If SerieEpisoder.Count <> 0 Then
@@ -399,8 +399,9 @@ Public Class Torrents
         Dim SettingsData As New Settings
         xmlDoc = XDocument.Load(SettingsData.XmlDb)
         Dim Func As New Functions
+        ' Val reads a missing or non-numeric Sesong or Episod as 0, as the readers do.
         x = (From T In xmlDoc.Elements("Serier").Elements("Torrentz").Elements("item") _
-        Where T.@SerieId = SerieId And T.@Sesong = Sesong And T.@Episod = Episod _
+        Where T.@SerieId = SerieId And Val(T.@Sesong) = Sesong And Val(T.@Episod) = Episod _
              Select T).First
 
         ' To avoid correcting all files
