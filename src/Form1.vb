@@ -214,7 +214,7 @@ Public Class Form1
     End Sub
 
     Private Sub BtnBladdra_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnSeriesBladdra.Click
-        FolderBrowserDialog1.ShowDialog()
+        If FolderBrowserDialog1.ShowDialog() <> DialogResult.OK Then Exit Sub
         TBSeriesFolder.Text = FolderBrowserDialog1.SelectedPath
         Settings.MyFolder = TBSeriesFolder.Text
 
@@ -225,7 +225,7 @@ Public Class Form1
         If Not TBSeriesFolder.Text = "" Then
             If IO.Directory.Exists(TBSeriesFolder.Text) Then
                 Dim Mf As MySeriesFiles = New MySeriesFiles().GetFile("lost", 4, 13)
-                SetText(Mf.Filename)
+                If Not Mf Is Nothing Then SetText(Mf.Filename)
                 
 
             End If
@@ -276,7 +276,7 @@ Public Class Form1
     End Sub
     Private Sub TVSesonger_AfterExpand(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles TVSesonger.AfterExpand
 
-        Dim vNode As TreeNode = CType(sender, TreeView).SelectedNode
+        Dim vNode As TreeNode = e.Node
         If Not vNode Is Nothing Then
             If vNode.Text.StartsWith("S") Then
 
@@ -326,8 +326,8 @@ Public Class Form1
                 GBEpisod.Text = SelectedSerie.SeriesName & " S" & vNode.Parent.Text.Substring(1, 2) & "E" & vNode.Text.Substring(1, 2) & " - " & torrent.File
 
 
-                ' An episode whose node text carries "(Ej Nerladdad)" cannot be played.
-                If Not InStr(vNode.Text, "(Ej Nerladdad)") = 0 Then
+                ' An episode that is not marked downloaded ("Ej Nerladdad") cannot be played.
+                If Not torrent.Downloaded Then
                     BtnWatch.Enabled = False
                 Else
                     BtnWatch.Enabled = True
@@ -428,7 +428,7 @@ Public Class Form1
 
     Private Sub CbLaddatNed_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CbLaddatNed.CheckedChanged
 
-        If LVSerier.SelectedItems.Count = 0 Then
+        If LVSerier.SelectedItems.Count = 0 OrElse TVSesonger.SelectedNode Is Nothing Then
         Else
 
             If TVSesonger.SelectedNode.Text.StartsWith("E") Then
@@ -514,9 +514,9 @@ Public Class Form1
             If Serie.Status = "Continuing" Then
                 Dim KommandeEpisod As TvDb.Episode
                 If Not lastTorrent Is Nothing Then
-                    ' The next episode is the first torrent after the last one that still has no
-                    ' Antal. Its air date is looked up in TvDb.
-                    KommandeEpisod = New TorrentWatcher.TvDb.Episode().GetById((From x As Torrents In New Torrents().GetBySerieId(Serie.id) Where x.Antal = Nothing And x.Sesong >= lastTorrent.Sesong And x.Episod > lastTorrent.Episod Select x.EpisodId).FirstOrDefault())
+                    ' The next episode is the first torrent after the last one, by season and then
+                    ' episode number, that still has no Antal. Its air date is looked up in TvDb.
+                    KommandeEpisod = New TorrentWatcher.TvDb.Episode().GetById((From x As Torrents In New Torrents().GetBySerieId(Serie.id) Where x.Antal = Nothing And (CInt(x.Sesong) > CInt(lastTorrent.Sesong) Or CInt(x.Sesong) = CInt(lastTorrent.Sesong) And CInt(x.Episod) > CInt(lastTorrent.Episod)) Select x.EpisodId).FirstOrDefault())
 
                 Else
                     KommandeEpisod = New TvDb.Episode().GetById((From x As Torrents In New Torrents().GetBySerieId(Serie.id) Where x.Antal = Nothing Select x.EpisodId).FirstOrDefault())
@@ -741,7 +741,7 @@ Public Class Form1
 
 
     Private Sub BTNLaddaNed_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BTNLaddaNed.Click
-        If TVSesonger.SelectedNode.Text.StartsWith("E") Then
+        If Not TVSesonger.SelectedNode Is Nothing AndAlso TVSesonger.SelectedNode.Text.StartsWith("E") Then
             ' Ladda Ned
 
             Dim vtorrent As Torrents = New Torrents().GetEpisod(SelectedSerie.id, SelectedSesong, SelectedEpisod)

@@ -41,9 +41,9 @@ Public Class MySeriesFiles
         Dim di As New IO.DirectoryInfo(S.MyFolder)
         ' The title must start right after a path separator (\ on Windows, / under Mono on Linux),
         ' so it can come from a folder name. Season
-        ' and episode are inserted unpadded: "Lost", 2, 5 matches "\Lost.S02E05.x264.mkv". The
-        ' character just before the extension dot must not be s, a, m, p, l or e.
-        Dim Fil As FileInfo = (From FI In di.GetFiles("*", SearchOption.AllDirectories) Where Regex.IsMatch(FI.FullName, "^.*[\\/]" & SerieTitel & ".*" & Sesong & ".{1,2}" & episod & ".*[^sample]\..{3,4}$", RegexOptions.IgnoreCase) Select FI).SingleOrDefault
+        ' and episode are inserted unpadded: "Lost", 2, 5 matches "\Lost.S02E05.x264.mkv". A name
+        ' ending in "sample" before the extension, such as "Lost.S02E05.sample.mkv", is left out.
+        Dim Fil As FileInfo = (From FI In di.GetFiles("*", SearchOption.AllDirectories) Where Regex.IsMatch(FI.FullName, "^.*[\\/]" & SerieTitel & ".*" & Sesong & ".{1,2}" & episod & ".*(?<!sample)\..{3,4}$", RegexOptions.IgnoreCase) Select FI).SingleOrDefault
         If Not Fil Is Nothing Then
             Dim MyFil As New MySeriesFiles
             MyFil.File = Fil.FullName
@@ -103,7 +103,7 @@ Public Class MySeriesFiles
 
     Property Extensions() As String
         Get
-            Return "*.avi;*.mkv"
+            Return If(_Extensions, "*.avi;*.mkv")
         End Get
         Set(ByVal value As String)
             _Extensions = value

@@ -58,11 +58,13 @@ Public MustInherit Class ProgramTest
         Pump(Function() F.TabControl1.Enabled)
     End Sub
 
+    ' Expands each node on the way, as the user opens a season, and selects the last.
     Protected Shared Function Node(ByVal F As Form1, ByVal ParamArray Path() As String) As TreeNode
         Dim Nodes As TreeNodeCollection = F.TVSesonger.Nodes
         Dim Found As TreeNode = Nothing
         For Each Part In Path
             Found = Nodes.Cast(Of TreeNode).Single(Function(N) N.Text = Part)
+            Found.Expand()
             Nodes = Found.Nodes
         Next
         F.TVSesonger.SelectedNode = Found

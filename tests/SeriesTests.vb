@@ -58,12 +58,14 @@ Public Class SeriesTests
 
     <Fact>
     Public Sub TheListShowsTheLastFoundEpisodeAndTheNextDateOrSlut()
+        Seed(80009, "Ten Nights", "Continuing", {1, 9, 1}, {1, 10, 0})
         Dim F As Form1 = Open()
         AddSerie(F, "The Watchers")
         AddSerie(F, "Lost")
         Search(F)
         Assert.Equal({"The Watchers", "S1", "E2", CStr(#1/16/2099#)}, Row(F, "The Watchers"))
         Assert.Equal({"Lost", "S4", "E13", "Slut"}, Row(F, "Lost"))
+        Assert.Equal({"Ten Nights", "S1", "E9", CStr(#1/11/2008#)}, Row(F, "Ten Nights"))
     End Sub
 
     <Fact>

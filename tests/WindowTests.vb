@@ -62,6 +62,9 @@ Public Class WindowTests
     <Fact>
     Public Sub MarkASeasonThenOneEpisodeDownloaded()
         Dim F As Form1 = TwoSeasons()
+        ' No node selected yet: nothing to mark.
+        F.CbLaddatNed.Checked = True
+        F.CbLaddatNed.Checked = False
         Node(F, "S01")
         F.CbLaddatNed.Checked = True
         Node(F, "S01", "E01 V")
@@ -102,6 +105,16 @@ Public Class WindowTests
         Assert.Equal(Media, F.TBSeriesFolder.Text)
         Click(F.BtnSeriesSearchMyFolder)
         Assert.Contains("Lost.S04E13.720p.HDTV.x264.mkv", F.TBLogg.Text)
+        ' A release name ending in one of the letters of "sample" is found; a sample file is not.
+        MyFolder("group", "Lost.S04E13.HDTV.XviD-LOL.avi")
+        File.WriteAllText(Path.Combine(Folder, "group", "Lost", "Lost.S04E13.HDTV.XviD-LOL.sample.avi"), "")
+        Click(F.BtnSeriesSearchMyFolder)
+        Assert.EndsWith(" Lost.S04E13.HDTV.XviD-LOL.avi", F.TBLogg.Lines(0))
+        ' Without the file, Sök logs nothing.
+        File.Delete(Path.Combine(Folder, "group", "Lost", "Lost.S04E13.HDTV.XviD-LOL.avi"))
+        Dim Logged As String = F.TBLogg.Text
+        Click(F.BtnSeriesSearchMyFolder)
+        Assert.Equal(Logged, F.TBLogg.Text)
     End Sub
 
     <Fact>
