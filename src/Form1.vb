@@ -254,7 +254,8 @@ Public Class Form1
 
 
             For Each sesong As String In result8
-                Dim stext As String = sesong.ToString
+                ' A missing or non-numeric Sesong of an older file is season 0, as the readers read it.
+                Dim stext As String = If(IsNumeric(sesong), sesong, "0")
                 ' Seasons are zero-padded to two digits because the tree handlers read the number
                 ' back with Substring(1, 2). For example, 5 becomes "S05", and Substring(1, 2)
                 ' gives "05".

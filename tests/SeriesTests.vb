@@ -99,10 +99,14 @@ Public Class SeriesTests
         Assert.Equal(#1/16/2099#, CDate(Item(1, 3).<Uppdaterad>.Value))
         Assert.Equal("0", Item(2, 1).<Antal>.Value)
         Assert.InRange(CDate(Item(2, 1).<Uppdaterad>.Value), Date.Now.AddMinutes(-1), Date.Now)
-        ' An item of an older file, without Sesong and Episod, is read and stored as S0E0.
+        ' An item of an older file, without Sesong and Episod, is season 0 in the tree, and is read
+        ' and stored as S0E0.
         Dim Db As XDocument = XDocument.Load("db.xml")
         Db.Root.<Torrentz>(0).Add(<item SerieId="80001"><EpisodId>2009</EpisodId><Antal>0</Antal><Uppdaterad></Uppdaterad></item>)
         Db.Save("db.xml")
+        F.LVSerier.Items(0).Selected = False
+        F.LVSerier.Items(0).Selected = True
+        Assert.Equal({"S01", "S02", "S00"}, F.TVSesonger.Nodes.Cast(Of TreeNode).Select(Function(N) N.Text))
         Search(F)
         Assert.InRange(CDate(Item(0, 0).<Uppdaterad>.Value), Date.Now.AddMinutes(-1), Date.Now)
     End Sub
