@@ -399,9 +399,9 @@ Public Class Torrents
         Dim SettingsData As New Settings
         xmlDoc = XDocument.Load(SettingsData.XmlDb)
         Dim Func As New Functions
-        ' Val reads a missing or non-numeric Sesong or Episod as 0, as the readers do.
+        ' A missing or non-numeric Sesong or Episod is 0, as the readers read it.
         x = (From T In xmlDoc.Elements("Serier").Elements("Torrentz").Elements("item") _
-        Where T.@SerieId = SerieId And Val(T.@Sesong) = Sesong And Val(T.@Episod) = Episod _
+        Where T.@SerieId = SerieId And If(IsNumeric(T.@Sesong), T.@Sesong, "0") = Sesong And If(IsNumeric(T.@Episod), T.@Episod, "0") = Episod _
              Select T).First
 
         ' To avoid correcting all files
