@@ -376,14 +376,14 @@ Public Class Form1
 
             ' The series record and all of its torrents are deleted, so that no torrents are left
             ' for a series that is gone.
-            serie.Detelte(SelectedSerie.id)
+            serie.Delete(SelectedSerie.id)
 
             Dim TvDbSerie As New TvDb.Serier
-            TvDbSerie.Detelte(SelectedSerie.id)
+            TvDbSerie.Delete(SelectedSerie.id)
 
             Dim Torrents As New Torrents
 
-            Torrents.Detelte(SelectedSerie.id)
+            Torrents.Delete(SelectedSerie.id)
 
             SetLBSerier()
 
@@ -400,7 +400,7 @@ Public Class Form1
 
             Dim Torrents As New Torrents
 
-            Torrents.Detelte(SelectedSerie.id, SelectedSesong, SelectedEpisod)
+            Torrents.Delete(SelectedSerie.id, SelectedSesong, SelectedEpisod)
 
             SetLBSerier()
 
@@ -417,7 +417,7 @@ Public Class Form1
         Else
 
             Dim Torrents As New Torrents
-            Torrents.Detelte(SelectedSerie.id, SelectedSesong)
+            Torrents.Delete(SelectedSerie.id, SelectedSesong)
 
             SetLBSerier()
 
@@ -482,7 +482,7 @@ Public Class Form1
 
     Private Sub BtnDeleteMovie_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnDeleteMovie.Click
         Dim M As New Movie
-        M.Detelte(SelectedMovie)
+        M.Delete(SelectedMovie)
         SetLbMovies()
 
 

@@ -161,7 +161,7 @@ Public Class Movie
     ''' <summary>
     ''' Removes every item with this title, duplicates included.
     ''' </summary>
-    Public Sub Detelte(ByVal MovieTitel As String)
+    Public Sub Delete(ByVal MovieTitel As String)
         Dim S As New Settings()
         Dim Db As XDocument = XDocument.Load(S.XmlDb)
         Db.Elements("Serier").Elements("Movies").Elements("item").Where(Function(x) x.Elements("Titel").Value = MovieTitel).Remove()

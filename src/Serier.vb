@@ -95,7 +95,7 @@ Public Class Serier
     ''' <summary>
     ''' Removes every item with this SerieId. The file is saved even when nothing matched.
     ''' </summary>
-    Public Sub Detelte(ByVal SerieId As Integer)
+    Public Sub Delete(ByVal SerieId As Integer)
         Dim S As New Settings
         Dim xmlDoc As XDocument = XDocument.Load(S.XmlDb)
         Dim query As IEnumerable(Of XElement) = From item In xmlDoc.Elements("Serier").Elements("items").Elements("item") Where item.Elements("SerieId").Value = SerieId

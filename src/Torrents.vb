@@ -425,7 +425,7 @@ Public Class Torrents
     ''' Removes every item of the series. The two overloads below narrow this to one season, or to
     ''' one episode.
     ''' </summary>
-    Public Sub Detelte(ByVal SerieId As Integer)
+    Public Sub Delete(ByVal SerieId As Integer)
         ' ## Löscht die Angabe der Torrent-Episode 
         Dim xmlDoc As XDocument
         Dim SettingsData As New Settings
@@ -434,7 +434,7 @@ Public Class Torrents
         xmlDoc.Save(SettingsData.XmlDb)
     End Sub
 
-    Public Sub Detelte(ByVal SerieId As Integer, ByVal SerieSesong As Integer)
+    Public Sub Delete(ByVal SerieId As Integer, ByVal SerieSesong As Integer)
         ' ## Löscht die Angabe der Torrent-Episode 
         Dim xmlDoc As XDocument
         Dim SettingsData As New Settings
@@ -445,7 +445,7 @@ Public Class Torrents
         xmlDoc.Save(SettingsData.XmlDb)
     End Sub
 
-    Public Sub Detelte(ByVal SerieId As Integer, ByVal SerieSesong As Integer, ByVal SerieEpisod As Integer)
+    Public Sub Delete(ByVal SerieId As Integer, ByVal SerieSesong As Integer, ByVal SerieEpisod As Integer)
         ' ## Löscht die Angabe der Torrent-Episode
         Dim xmlDoc As XDocument
         Dim SettingsData As New Settings

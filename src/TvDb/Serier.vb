@@ -288,7 +288,7 @@ Namespace TvDb
                                     New XElement("zap2it_id", zap2it_id)))
             doc2.Save(Setting1.XmlDb)
         End Sub
-        Public Sub Detelte(ByVal SerieId As Integer)
+        Public Sub Delete(ByVal SerieId As Integer)
             Dim Setting As New Settings
             Dim doc As XDocument = XDocument.Load(Setting.XmlDb)
             doc.Elements("Serier").Elements("TvDb").Elements("Serier").Elements("item").Where(Function(xe) xe.Elements("id").Value = SerieId).Remove()
