@@ -246,14 +246,14 @@ Public Class Form1
             TVSesonger.Nodes.Clear()
             Dim root As XDocument = XDocument.Load(Settings.XmlDb)
 
-            Dim result8 = From T In root.Elements("Serier").Elements("Torrentz").Elements("item") _
+            Dim Sesonger = From T In root.Elements("Serier").Elements("Torrentz").Elements("item") _
                     Where T.@SerieId = SerieId _
                     Select Sesong = T.@Sesong Distinct
 
 
 
 
-            For Each sesong As String In result8
+            For Each sesong As String In Sesonger
                 ' A missing or non-numeric Sesong of an older file is season 0, as the readers read it.
                 Dim stext As String = If(IsNumeric(sesong), sesong, "0")
                 ' Seasons are zero-padded to two digits because the tree handlers read the number

@@ -12,36 +12,36 @@ Public Class Movie
         Dim mov = (From m In Db.Elements("Serier").Elements("Movies").Elements("item") _
                    Where m.Elements("Titel").Value = MovieTitel _
                    Select m).SingleOrDefault
-        Dim M2 As New Movie
+        Dim Film As New Movie
         If mov IsNot Nothing Then
-            M2.Titel = mov.Elements("Titel").Value
+            Film.Titel = mov.Elements("Titel").Value
             ' A missing or unparseable date becomes Nothing, which is DateTime.MinValue. That
             ' makes the six-hour check in UpdateMovie pass at once.
             If IsDate(mov.Descendants("Skapad").Value) Then
-                M2.Skapad = mov.Descendants("Skapad").Value
+                Film.Skapad = mov.Descendants("Skapad").Value
             Else
-                M2.Skapad = Nothing
+                Film.Skapad = Nothing
             End If
             If IsDate(mov.Descendants("Uppdaterad").Value) Then
-                M2.Uppdaterad = mov.Descendants("Uppdaterad").Value
+                Film.Uppdaterad = mov.Descendants("Uppdaterad").Value
             Else
-                M2.Uppdaterad = Nothing
+                Film.Uppdaterad = Nothing
             End If
-            M2.Url = mov.Elements("Url").Value
+            Film.Url = mov.Elements("Url").Value
             ' A missing or non-numeric count reads as 0, so the title stays on the watch list.
             If IsNumeric(mov.Elements("Antal").Value) Then
-                M2.Antal = mov.Elements("Antal").Value
+                Film.Antal = mov.Elements("Antal").Value
             Else
-                M2.Antal = 0
+                Film.Antal = 0
             End If
             ' A missing or empty element reads as not downloaded.
             If mov.Elements("Downloaded").Value <> "" Then
-                M2.Downloaded = mov.Elements("Downloaded").Value
+                Film.Downloaded = mov.Elements("Downloaded").Value
             Else
-                M2.Downloaded = False
+                Film.Downloaded = False
             End If
         End If
-        Return M2
+        Return Film
     End Function
     Public Function GetBevakade() As List(Of Movie)
         Dim S As New Settings()
@@ -144,18 +144,18 @@ Public Class Movie
     ''' The item is found by the title passed in, not by Titel, so Titel may hold a new name. First
     ''' throws if no item matches.
     ''' </summary>
-    Public Sub Update(ByVal SerieTitel As String)
+    Public Sub Update(ByVal MovieTitel As String)
         Dim S As New Settings()
         Dim Db As XDocument = XDocument.Load(S.XmlDb)
-        Dim serieOut = (From x In Db.Elements("Serier").Elements("Movies").Elements("item") _
-                        Where x.Elements("Titel").Value = SerieTitel).First
+        Dim mov = (From x In Db.Elements("Serier").Elements("Movies").Elements("item") _
+                   Where x.Elements("Titel").Value = MovieTitel).First
 
-        serieOut.Elements("Titel").Value = Titel
-        serieOut.Elements("Skapad").Value = Skapad
-        serieOut.Elements("Uppdaterad").Value = Uppdaterad
-        serieOut.Elements("Url").Value = Url
-        serieOut.Elements("Antal").Value = Antal
-        serieOut.Elements("Downloaded").Value = Downloaded
+        mov.Elements("Titel").Value = Titel
+        mov.Elements("Skapad").Value = Skapad
+        mov.Elements("Uppdaterad").Value = Uppdaterad
+        mov.Elements("Url").Value = Url
+        mov.Elements("Antal").Value = Antal
+        mov.Elements("Downloaded").Value = Downloaded
         Db.Save(S.XmlDb)
     End Sub
     ''' <summary>

@@ -36,21 +36,21 @@ Public Class Serier
         Dim xmlDoc As XDocument = XDocument.Load(S.XmlDb)
         Dim query As IEnumerable(Of XElement) = From item In xmlDoc.Elements("Serier").Elements("items").Elements("item") Where _
             item.Elements("SerieId").Value = SerieId Select item
-        Dim SerieList As New Serier
+        Dim Serie As New Serier
         If Not query Is Nothing Then
             If IsNumeric(query.Elements("SerieId").Value) Then
-                SerieList.SerieId = query.Elements("SerieId").Value
+                Serie.SerieId = query.Elements("SerieId").Value
             Else
-                SerieList.SerieId = 0
+                Serie.SerieId = 0
             End If
-            SerieList.Titel = query.Elements("Titel").Value
+            Serie.Titel = query.Elements("Titel").Value
             If IsDate(query.Descendants("LastUpdate").Value) Then
-                SerieList.LastUpdate = query.Descendants("LastUpdate").Value
+                Serie.LastUpdate = query.Descendants("LastUpdate").Value
             Else
-                SerieList.LastUpdate = Nothing
+                Serie.LastUpdate = Nothing
             End If
         End If
-        Return SerieList
+        Return Serie
     End Function
     ''' <summary>
     ''' Match on the exact, case-sensitive title.

@@ -62,30 +62,30 @@ Namespace TvDb
           .Elements("item") _
           Where xe.Elements("SeriesID").Value = SeriesID _
           Select xe).FirstOrDefault
-            Dim Serier31 As New Serier
+            Dim Serie As New Serier
             If Series Is Nothing = False Then
-                Serier31.id = Series.Elements("id").Value
-                Serier31.Actors = Series.Elements("Actors").Value
-                Serier31.Airs_DayOfWeek = Series.Elements("Airs_DayOfWeek").Value
-                Serier31.Airs_Time = Series.Elements("Airs_Time").Value
-                Serier31.ContentRating = Series.Elements("ContentRating").Value
-                Serier31.FirstAired = Series.Elements("FirstAired").Value
-                Serier31.Genre = Series.Elements("Genre").Value
-                Serier31.IMDB_ID = Series.Elements("IMDB_ID").Value
-                Serier31.Language = Series.Elements("Language").Value
-                Serier31.Network = Series.Elements("Network").Value
-                Serier31.Overview = Series.Elements("Overview").Value
-                Serier31.Rating = Series.Elements("Rating").Value
-                Serier31.Runtime = Series.Elements("Runtime").Value
-                Serier31.SeriesID = Series.Elements("SeriesID").Value
-                Serier31.SeriesName = Series.Elements("SeriesName").Value
-                Serier31.Status = Series.Elements("Status").Value
-                Serier31.banner = Series.Elements("banner").Value
-                Serier31.fanart = Series.Elements("fanart").Value
-                Serier31.lastupdated = Series.Elements("lastupdated").Value
-                Serier31.zap2it_id = Series.Elements("zap2it_id").Value
+                Serie.id = Series.Elements("id").Value
+                Serie.Actors = Series.Elements("Actors").Value
+                Serie.Airs_DayOfWeek = Series.Elements("Airs_DayOfWeek").Value
+                Serie.Airs_Time = Series.Elements("Airs_Time").Value
+                Serie.ContentRating = Series.Elements("ContentRating").Value
+                Serie.FirstAired = Series.Elements("FirstAired").Value
+                Serie.Genre = Series.Elements("Genre").Value
+                Serie.IMDB_ID = Series.Elements("IMDB_ID").Value
+                Serie.Language = Series.Elements("Language").Value
+                Serie.Network = Series.Elements("Network").Value
+                Serie.Overview = Series.Elements("Overview").Value
+                Serie.Rating = Series.Elements("Rating").Value
+                Serie.Runtime = Series.Elements("Runtime").Value
+                Serie.SeriesID = Series.Elements("SeriesID").Value
+                Serie.SeriesName = Series.Elements("SeriesName").Value
+                Serie.Status = Series.Elements("Status").Value
+                Serie.banner = Series.Elements("banner").Value
+                Serie.fanart = Series.Elements("fanart").Value
+                Serie.lastupdated = Series.Elements("lastupdated").Value
+                Serie.zap2it_id = Series.Elements("zap2it_id").Value
             End If
-            Return Serier31
+            Return Serie
         End Function
         Public Function GetByTitel(ByVal SerieTitel As String) As Serier
             Dim Setting As New Settings
@@ -98,30 +98,30 @@ Namespace TvDb
           .Elements("item") _
           Where xe.Elements("SeriesName").Value.ToLower = SerieTitel.ToLower _
           Select xe).FirstOrDefault
-            Dim Serier31 As New Serier
+            Dim Serie As New Serier
             If Series Is Nothing = False Then
-                Serier31.id = Series.Elements("id").Value
-                Serier31.Actors = Series.Elements("Actors").Value
-                Serier31.Airs_DayOfWeek = Series.Elements("Airs_DayOfWeek").Value
-                Serier31.Airs_Time = Series.Elements("Airs_Time").Value
-                Serier31.ContentRating = Series.Elements("ContentRating").Value
-                Serier31.FirstAired = Series.Elements("FirstAired").Value
-                Serier31.Genre = Series.Elements("Genre").Value
-                Serier31.IMDB_ID = Series.Elements("IMDB_ID").Value
-                Serier31.Language = Series.Elements("Language").Value
-                Serier31.Network = Series.Elements("Network").Value
-                Serier31.Overview = Series.Elements("Overview").Value
-                Serier31.Rating = Series.Elements("Rating").Value
-                Serier31.Runtime = Series.Elements("Runtime").Value
-                Serier31.SeriesID = Series.Elements("SeriesID").Value
-                Serier31.SeriesName = Series.Elements("SeriesName").Value
-                Serier31.Status = Series.Elements("Status").Value
-                Serier31.banner = Series.Elements("banner").Value
-                Serier31.fanart = Series.Elements("fanart").Value
-                Serier31.lastupdated = Series.Elements("lastupdated").Value
-                Serier31.zap2it_id = Series.Elements("zap2it_id").Value
+                Serie.id = Series.Elements("id").Value
+                Serie.Actors = Series.Elements("Actors").Value
+                Serie.Airs_DayOfWeek = Series.Elements("Airs_DayOfWeek").Value
+                Serie.Airs_Time = Series.Elements("Airs_Time").Value
+                Serie.ContentRating = Series.Elements("ContentRating").Value
+                Serie.FirstAired = Series.Elements("FirstAired").Value
+                Serie.Genre = Series.Elements("Genre").Value
+                Serie.IMDB_ID = Series.Elements("IMDB_ID").Value
+                Serie.Language = Series.Elements("Language").Value
+                Serie.Network = Series.Elements("Network").Value
+                Serie.Overview = Series.Elements("Overview").Value
+                Serie.Rating = Series.Elements("Rating").Value
+                Serie.Runtime = Series.Elements("Runtime").Value
+                Serie.SeriesID = Series.Elements("SeriesID").Value
+                Serie.SeriesName = Series.Elements("SeriesName").Value
+                Serie.Status = Series.Elements("Status").Value
+                Serie.banner = Series.Elements("banner").Value
+                Serie.fanart = Series.Elements("fanart").Value
+                Serie.lastupdated = Series.Elements("lastupdated").Value
+                Serie.zap2it_id = Series.Elements("zap2it_id").Value
             End If
-            Return Serier31
+            Return Serie
         End Function
         Public Function GetNewSerie(ByVal SerieTitel As String) As Serier
             Dim Setting As New Settings
@@ -261,11 +261,11 @@ Namespace TvDb
             Return newserier
         End Function
         Public Sub CreateNew()
-            Dim Setting1 As New Settings
-            Dim doc2 As XDocument = XDocument.Load(Setting1.XmlDb)
-            Dim Series1 = doc2.Elements("Serier")(0).Elements("TvDb")(0).Elements("Serier")(0)
+            Dim Setting As New Settings
+            Dim doc As XDocument = XDocument.Load(Setting.XmlDb)
+            Dim Series = doc.Elements("Serier")(0).Elements("TvDb")(0).Elements("Serier")(0)
 
-            Series1.Add(New XElement("item", _
+            Series.Add(New XElement("item", _
                                     New XElement("id", id), _
                                      New XElement("SeriesName", SeriesName), _
                                      New XElement("Status", Status), _
@@ -286,7 +286,7 @@ Namespace TvDb
                                     New XElement("Network", Network), _
                                     New XElement("SeriesID", SeriesID), _
                                     New XElement("zap2it_id", zap2it_id)))
-            doc2.Save(Setting1.XmlDb)
+            doc.Save(Setting.XmlDb)
         End Sub
         Public Sub Delete(ByVal SerieId As Integer)
             Dim Setting As New Settings
