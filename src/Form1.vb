@@ -13,7 +13,6 @@ Public Class Form1
         NotifyIcon1.Visible = False
         SetLBSerier()
         SetLbMovies()
-        Dim root As XDocument = XDocument.Load(Settings.XmlDb)
         isDbAccessible = False
         TBSeriesFolder.Text = Settings.MyFolder
         isDbAccessible = True
@@ -30,7 +29,6 @@ Public Class Form1
         BTNLaddaNed.Enabled = False
         BtnDeleteSesong.Enabled = False
         BtnDeleteEpisod.Enabled = False
-        Dim f As New Functions
 
     End Sub
 
@@ -300,9 +298,6 @@ Public Class Form1
                 SelectedSesong = Convert.ToInt32(vNode.Parent.Text.Substring(1, 2))
 
                 ' Hämta data
-                Dim root As XDocument = XDocument.Load(Settings.XmlDb)
-
-                Dim Funtions As New Functions()
 
                 ' Torrents
                 Dim torrent As Torrents = New Torrents().GetEpisod(SelectedSerie.id, SelectedSesong, SelectedEpisod)
@@ -543,8 +538,6 @@ Public Class Form1
     Public Sub TVSesongUpdateraEpisoder(ByVal ParentNode As TreeNode, ByVal SerieSesong As Integer)
 
         If Not SelectedSerie Is Nothing Then
-            Dim root As XDocument = XDocument.Load(Settings.XmlDb)
-
             For Each Item As Torrents In New Torrents().GetEpisoder(SelectedSerie.id, SerieSesong)
 
                 Dim iStr As String = Item.Episod
@@ -658,11 +651,8 @@ Public Class Form1
 #End Region
 
     Private Sub LVSerier_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LVSerier.SelectedIndexChanged
-        Dim SerieId As Integer = 0
-
         If Not LVSerier.SelectedItems.Count = 0 Then
             SelectedSerie = DirectCast(LVSerier.SelectedItems(0).Tag, TvDb.Serier)
-            SerieId = SelectedSerie.id
             PBSerieBanner.ImageLocation = SelectedSerie.banner
             PBSerieBanner.SizeMode = PictureBoxSizeMode.StretchImage
             LBSkadespelare.Items.Clear()
@@ -677,7 +667,6 @@ Public Class Form1
             Next
         Else
             SelectedSerie = Nothing
-            SerieId = 0
         End If
 
         If Not SelectedSerie Is Nothing Then

@@ -201,7 +201,6 @@ Public Class Movie
         Dim Antal = 0
 
         If M.Titel <> "" Then
-            Dim F As New Functions
             If DateDiff(DateInterval.Hour, M.Uppdaterad, Date.Now) > 6 Then
                 Dim ms As String = Uri.EscapeDataString(M.Titel)
                 Dim xml As XDocument = XDocument.Load("http://www.torrentz.com/feed_movies?q=" & ms)

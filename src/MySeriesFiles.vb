@@ -14,8 +14,6 @@ Public Class MySeriesFiles
     ''' </summary>
     Public Function GetAllFiles() As List(Of MySeriesFiles)
         Dim S As New Settings
-        Dim xmlDoc As XDocument = XDocument.Load(S.XmlDb)
-        Dim F As New Functions
         Dim FileList As New List(Of MySeriesFiles)
         Dim di As New IO.DirectoryInfo(S.MyFolder)
         For Each FileInfo In di.GetFiles("*", SearchOption.AllDirectories)
@@ -37,7 +35,6 @@ Public Class MySeriesFiles
         If Not System.IO.Directory.Exists(S.MyFolder) Then
             Return Nothing
         End If
-        Dim searchFormat As New Regex("^.*\\" & SerieTitel & ".*" & Sesong & ".{1,2}" & episod & ".*[^sample]\..{3,4}$")
         Dim di As New IO.DirectoryInfo(S.MyFolder)
         ' The title must start right after a path separator (\ on Windows, / under Mono on Linux),
         ' so it can come from a folder name. Season

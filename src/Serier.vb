@@ -86,7 +86,6 @@ Public Class Serier
     Public Sub Update(ByVal SerieTitel As String)
         Dim S As New Settings
         Dim xmlDoc As XDocument = XDocument.Load(S.XmlDb)
-        Dim F As New Functions
         Dim xmFil As XElement = (From item In xmlDoc.Elements("Serier").Elements("items").Elements("item") Where item.Elements("Titel").Value = SerieTitel).First
         xmFil.Elements("SerieId").Value = SerieId
         xmFil.Elements("Titel").Value = Titel

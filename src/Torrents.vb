@@ -192,7 +192,6 @@ Public Class Torrents
         Dim xmlDoc As XDocument
         Dim SettingsData As New Settings
         xmlDoc = XDocument.Load(SettingsData.XmlDb)
-        Dim Func As New Functions
         x = (From T In xmlDoc.Elements("Serier").Elements("Torrentz").Elements("item") _
         Where T.@SerieId = SerieId And T.@Sesong = SerieSesong And T.@Episod = SerieEpisod _
              Select T).First
@@ -276,13 +275,11 @@ Public Class Torrents
     ''' </summary>
     Public Function GetEpisod(ByVal T As Torrents) As Integer
         ' ## Prüft ob eine Torrent-Episode bereits verfügbar ist
-        Dim i As Integer = 0
         If T.SerieId = 0 Then
-            Return i
+            Return 0
         End If
         If T.Antal = 0 Then
 
-            Dim Func As New Functions
             Dim SerieEpisoder As IEnumerable(Of XElement)
             If DateDiff(DateInterval.Hour, T.Uppdaterad, DateTime.Now) > 2 Then
                 Dim td As New TorrentWatcher.TvDb.Episode
@@ -359,7 +356,7 @@ Public Class Torrents
             End If
         End If
 
-        Return i
+        Return 0
     End Function
 
     ''' <summary>
@@ -398,7 +395,6 @@ Public Class Torrents
         Dim xmlDoc As XDocument
         Dim SettingsData As New Settings
         xmlDoc = XDocument.Load(SettingsData.XmlDb)
-        Dim Func As New Functions
         ' A missing or non-numeric Sesong or Episod is 0, as the readers read it.
         x = (From T In xmlDoc.Elements("Serier").Elements("Torrentz").Elements("item") _
         Where T.@SerieId = SerieId And If(IsNumeric(T.@Sesong), T.@Sesong, "0") = Sesong And If(IsNumeric(T.@Episod), T.@Episod, "0") = Episod _

@@ -1,6 +1,5 @@
 Imports System.IO
 Imports System.Net
-Imports System.Text
 Imports System.Xml
 
 Namespace TvDb
@@ -124,7 +123,7 @@ Public Class Episode
         If Data IsNot Nothing Then
             ' Only an Episode of the requested series is accepted. More than one matching Episode
             ' element makes SingleOrDefault throw.
-            Dim xEp = (From T In Data.Elements("Data").Elements("Episode") Where T.Elements("seriesid").Value = SerieId).Select(Function(T) T).SingleOrDefault
+            Dim xEp = (From T In Data.Elements("Data").Elements("Episode") Where T.Elements("seriesid").Value = SerieId).SingleOrDefault
             Dim Episode As Episode = New Episode
 
             ' If nothing matches, or the episode is already stored, the method returns an empty
@@ -241,7 +240,7 @@ Public Class Episode
                 t.SerieId = Me.seriesid
                 ' Set to the day after first airing; an episode aired on day D gets D plus one. An
                 ' unset FirstAired gives the day after Date.MinValue.
-                t.Uppdaterad = DateAdd("d", 1, CDate(Me.FirstAired))
+                t.Uppdaterad = DateAdd("d", 1, Me.FirstAired)
                 t.Url = ""
                 t.CreateNew()
             End If
@@ -310,8 +309,7 @@ Public Class Episode
             Dim Url As String = "http://thetvdb.com/banners/" & Value
             Dim Request As WebRequest = WebRequest.Create(Url)
             Using Response As WebResponse = Request.GetResponse()
-                Dim _Reader As New StreamReader(Response.GetResponseStream, Encoding.UTF7)
-                Dim Img As Image = Image.FromStream(_Reader.BaseStream)
+                Dim Img As Image = Image.FromStream(Response.GetResponseStream)
                 Dim ImageName As String = Path.GetFileName(Value)
 
                 ' Creates the local folder part of the name, if it has one, before saving, since

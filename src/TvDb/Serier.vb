@@ -130,8 +130,6 @@ Namespace TvDb
             Dim doc As XDocument = XDocument.Load(url)
             Dim BestLanguage = From xe In doc.Elements("Data").Elements("Series") Where xe.Elements("SeriesName").Value.ToLower = SerieTitel.ToLower Select xe
 
-            Dim Func As New Functions
-
             Dim newserier As New Serier
             Dim LanguageSeries As XElement = Nothing
             If BestLanguage.Count > 1 Then
@@ -340,8 +338,7 @@ Namespace TvDb
                 Dim imageUrl As String = "http://thetvdb.com/banners/" & Value
                 Dim request As WebRequest = WebRequest.Create(imageUrl)
                 Using r As WebResponse = request.GetResponse()
-                    Dim sr As New StreamReader(r.GetResponseStream(), System.Text.Encoding.UTF7)
-                    Dim x As Image = Image.FromStream(sr.BaseStream())
+                    Dim x As Image = Image.FromStream(r.GetResponseStream())
 
                     Dim filename As String = Path.GetFileName(Value)
                     If Value <> filename AndAlso Directory.Exists(Value.Replace(filename, "")) = False Then
